@@ -542,6 +542,7 @@ Public Class frmMain
             If File.Exists(sLayerToOpen) Then
 
                 tpsGisMapControl.addLayerFromFile(sLayerToOpen)
+                tpsGisMapControl.LayerVisibility(tpsGisMapControl.layerCount - 1) = bVisible
 
                 If (bVisible) Then
                     sLayer = sLayerToOpen & "-ON"
@@ -552,10 +553,9 @@ Public Class frmMain
                 ' The whole list is rebuilt from the map control after each add, with check marks
                 ' taken from each layer's current visibility.
                 clbLyrFiles.Items.Clear()
-                sLayerFileList.Clear()
                 Do While iLayer < tpsGisMapControl.layerCount
                     bVisible = tpsGisMapControl.LayerVisibility(iLayer)
-                    sLayerFileList(tpsGisMapControl.getLayerName(iLayer)) = sLayer
+                    If Not sLayerFileList.ContainsKey(tpsGisMapControl.getLayerName(iLayer)) Then sLayerFileList(tpsGisMapControl.getLayerName(iLayer)) = sLayer
                     clbLyrFiles.Items.Add(tpsGisMapControl.getLayerName(iLayer), bVisible)
                     iLayer += 1
                 Loop
