@@ -623,6 +623,7 @@ Public Class frmMain
                 AddLayerFromFile(s)
             End If
         Next
+        SaveLayerList()
 
     End Sub
 

@@ -48,12 +48,15 @@ Namespace GisStandIn
 
         Protected Overrides Sub OnPaint(ByVal e As PaintEventArgs)
             MyBase.OnPaint(e)
-            ' The view extent is fitted into the window, y upwards; a point-sized extent gets one unit.
+            ' The view extent is fitted into the middle of the window, y upwards; a point-sized extent
+            ' gets one unit.
             Dim dWidth As Double = Math.Max(_extent.XMax - _extent.XMin, 1)
             Dim dHeight As Double = Math.Max(_extent.YMax - _extent.YMin, 1)
             Dim dScale As Double = Math.Min((ClientSize.Width - 10) / dWidth, (ClientSize.Height - 10) / dHeight)
             If dScale <= 0 Then Return
-            Dim toScreen As Func(Of Vertex, PointF) = Function(v) New PointF(CSng(5 + (v.X - _extent.XMin) * dScale), CSng(ClientSize.Height - 5 - (v.Y - _extent.YMin) * dScale))
+            Dim dLeft As Double = (ClientSize.Width - dWidth * dScale) / 2
+            Dim dBottom As Double = (ClientSize.Height + dHeight * dScale) / 2
+            Dim toScreen As Func(Of Vertex, PointF) = Function(v) New PointF(CSng(dLeft + (v.X - _extent.XMin) * dScale), CSng(dBottom - (v.Y - _extent.YMin) * dScale))
             For i As Integer = 0 To Layers.Count - 1
                 If Not Layers(i).Visible Then Continue For
                 Using pen As New Pen(colours(i Mod colours.Length), 2)
