@@ -12,6 +12,14 @@ Module Helpers
         File.WriteAllText(sIniFile, sText.Replace("|", vbLf))
     End Sub
 
+    ''' <summary>Starts the program with this ini file, its lines separated by "|".</summary>
+    Public Function startProgram(ByVal sIni As String) As FM_ESRI_Bkgnd.frmMain
+        writeIni(sIni)
+        Dim frm As New FM_ESRI_Bkgnd.frmMain
+        frm.Show()
+        Return frm
+    End Function
+
     Public Function readIni() As String
         Return File.ReadAllText(sIniFile)
     End Function

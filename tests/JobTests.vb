@@ -9,10 +9,7 @@ Public Class JobTests
 
     ''' <summary>Starts in ESRI mode with Roads shown and Wells hidden; sMore adds ini lines.</summary>
     Private Function startEsri(Optional ByVal sMore As String = "") As frmMain
-        writeIni("[MAPCONTROL]|MODE=ESRI|[mapcontrol]|Layers=" & sRoadsAndWells & "|" & sMore)
-        Dim frm As New frmMain
-        frm.Show()
-        Return frm
+        Return startProgram("[MAPCONTROL]|MODE=ESRI|[mapcontrol]|Layers=" & sRoadsAndWells & "|" & sMore)
     End Function
 
     Private Shared Function mapOf(ByVal frm As frmMain) As ItpsMapControl
@@ -69,9 +66,7 @@ Public Class JobTests
 
     <Fact>
     Public Sub AddTakesSeveralLayerFilesAtOnce()
-        writeIni("[MAPCONTROL]|MODE=ESRI")
-        Using frm As New frmMain
-            frm.Show()
+        Using frm As frmMain = startProgram("[MAPCONTROL]|MODE=ESRI")
             answerDialogs(Sub() frm.btnAddLyr.PerformClick(), """" & dataFile("parks.lyr") & """ """ & dataFile("wells.lyr") & """")
             Assert.Equal("Parks,Wells", listed(frm.clbLyrFiles.CheckedItems))
             Assert.Equal(2, mapOf(frm).layerCount)

@@ -18,10 +18,7 @@ Public Class RuleTests
     End Sub
 
     Private Shared Function startWithRoads() As frmMain
-        writeIni("[MAPCONTROL]|MODE=ESRI|[MapControl]|Layers=?" & dataFile("roads.lyr") & "-ON")
-        Dim frm As New frmMain
-        frm.Show()
-        Return frm
+        Return startProgram("[MAPCONTROL]|MODE=ESRI|[MapControl]|Layers=?" & dataFile("roads.lyr") & "-ON")
     End Function
 
     <Fact>
