@@ -68,8 +68,8 @@ Namespace Global.Trimble.TPS.TpsGisMapControls
 
         Public Function search(ByVal sLayer As String, ByVal sField As String, ByVal sText As String, ByVal bZoom As Boolean) As String() Implements ItpsMapControl.search
             Dim layer As GisStandIn.GisLayer = engine.Layers.Find(Function(l) l.Name = sLayer)
-            If layer Is Nothing OrElse Not layer.FieldNames.Contains(sField) Then Return New String() {}
-            Dim iField As Integer = Array.IndexOf(layer.FieldNames, sField)
+            Dim iField As Integer = If(layer Is Nothing, -1, Array.IndexOf(layer.FieldNames, sField))
+            If iField < 0 Then Return New String() {}
             If bZoom Then
                 Dim found As List(Of GisStandIn.Feature) = layer.Features.FindAll(Function(f) f.Values(iField) = sText)
                 If found.Count > 0 Then engine.Extent = GisStandIn.Envelope.Around(found)
