@@ -216,9 +216,10 @@ Public Class frmMain
             dY = EsriRect.yMin
 
             ' Snap the grid origin down to a multiple of gridSize so tile edges line up between
-            ' runs. Example: xMin 12345.6 and gridSize 1000 give 12346 \ 1000 = 12, so dX = 12000.
-            dX = CLng(dX) \ CLng(gridSize)
-            dY = CLng(dY) \ CLng(gridSize)
+            ' runs. Example: xMin 12345.6 and gridSize 1000 give Floor(12.3456) = 12, so dX = 12000,
+            ' and xMin -150 gives Floor(-0.15) = -1, so dX = -1000.
+            dX = Math.Floor(dX / gridSize)
+            dY = Math.Floor(dY / gridSize)
 
             dX = dX * gridSize
             dY = dY * gridSize

@@ -129,6 +129,18 @@ Public Class JobTests
             Assert.Contains("High Street", File.ReadAllText(Path.Combine(sTiles, "AA1.vdf")))
             Assert.Equal("AB3.vdf", frm.txtStatus.Text)
         End Using
+
+        ' The grid starts on the multiple of the grid size at or below the extent, negative or not.
+        Dim sPoints As String = Path.Combine(newFolder(), "points.lyr")
+        File.WriteAllText(sPoints, "LAYER Points" & vbLf & "FIELDS NAME" & vbLf & "POINT -150,-40 | West" & vbLf & "POINT 40,30 | East")
+        Using frm As frmMain = startProgram("[MAPCONTROL]|MODE=ESRI|[MapControl]|Layers=?" & sPoints & "-ON")
+            setArgument(frm, "MAXENTITIES", "1")
+            frm.txtGridSize.Text = "200"
+            Dim sTiles As String = newFolder()
+            frm.splitEsri(sTiles)
+            Assert.Equal("AA1.vdf,AB2.vdf", listed(Directory.GetFiles(sTiles).Select(AddressOf Path.GetFileName).OrderBy(Function(s) s)))
+            Assert.Contains("West", File.ReadAllText(Path.Combine(sTiles, "AA1.vdf")))
+        End Using
     End Sub
 
     <Fact>
