@@ -469,8 +469,8 @@ Public Class frmMain
             If (_bHolesEncountered) Then makeLogFile(Path.ChangeExtension(sGroup, ".info"), True)
             makeLogFile(Path.ChangeExtension(sGroup, ".log"), gbExportComplete)
 
-            MyBase.Dispose()
             Me.Close()
+            MyBase.Dispose()
 
         End If
 
