@@ -123,8 +123,8 @@ Public Class frmMain
     End Sub
     Public Sub splitEsri(ByVal sFolder As String)
         Trace.WriteLine("Starting to Split File")
-        ' Only an exception that reaches the outer Catch sets this to False. Early returns and
-        ' save retries that give up leave it True.
+        ' An exception that reaches the outer Catch, or a grid size that is not a positive number,
+        ' sets this to False. Other early returns and save retries that give up leave it True.
         gbExportComplete = True
         Try
 
@@ -207,8 +207,12 @@ Public Class frmMain
                 ' If the grid size text is not a number or is not positive, nothing is exported.
                 ' Typed input is limited to digits, but pasted text is not.
                 gridSize = Convert.ToDouble(txtGridSize.Text)
-                If gridSize <= 0 Then Return
+                If gridSize <= 0 Then
+                    gbExportComplete = False
+                    Return
+                End If
             Catch ex As Exception
+                gbExportComplete = False
                 Return
             End Try
             bkg.gridSize = gridSize

@@ -32,15 +32,16 @@ Public Class RuleTests
     End Sub
 
     <Fact>
-    Public Sub ABadGridSizeExportsNothingAndABadMaxEntitiesFailsTheExport()
+    Public Sub ABadGridSizeOrMaxEntitiesExportsNothingAndFailsTheExport()
         Using frm As frmMain = startWithRoads()
             Dim sFolder As String = newFolder()
             setArgument(frm, "MAXENTITIES", "1")
             frm.txtGridSize.Text = "0"
             frm.splitEsri(sFolder)
             Assert.Empty(Directory.GetFiles(sFolder))
-            Assert.True(CBool(field(frm, "gbExportComplete")))
+            Assert.False(CBool(field(frm, "gbExportComplete")))
 
+            frm.txtGridSize.Text = "100"
             setArgument(frm, "MAXENTITIES", "many")
             frm.splitEsri(sFolder)
             Assert.Empty(Directory.GetFiles(sFolder))
