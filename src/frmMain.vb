@@ -517,7 +517,7 @@ Public Class frmMain
         If B.ShowDialog() <> Windows.Forms.DialogResult.OK Then Return
 
         For Each Layer As String In B.FileNames
-            If clbLyrFiles.Items.IndexOf(Layer) < 0 Then
+            If Not sLayerFileList.ContainsValue(Layer & "-ON") And Not sLayerFileList.ContainsValue(Layer & "-OFF") Then
                 Try
                     AddLayerFromFile(Layer)
                 Catch ex As Exception
