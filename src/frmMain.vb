@@ -566,7 +566,7 @@ Public Class frmMain
                 Loop
             End If
         Catch ex As Exception
-
+            Trace.WriteLine(ex.Message)
         End Try
 
     End Sub
