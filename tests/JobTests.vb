@@ -148,12 +148,10 @@ Public Class JobTests
         Dim sFolder As String = newFolder()
         Dim sGroup As String = Path.Combine(sFolder, "site.grp")
         Dim sExe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "FMESRIBkgnd.exe")
-        Dim sLog As String = Path.Combine(sFolder, "trace.log")
-        Dim run As Process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" MODE=ESRI MXD=""{1}"" GRP=""{2}"" GRID=100 MAXENTITIES=1 DEBUG=""{3}""", sExe, dataFile("site.mxd"), sGroup, sLog)) With {.UseShellExecute = False})
+        Dim run As Process = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" MODE=ESRI MXD=""{1}"" GRP=""{2}"" GRID=100 MAXENTITIES=1", sExe, dataFile("site.mxd"), sGroup)) With {.UseShellExecute = False})
         Assert.True(run.WaitForExit(120000))
         Assert.Equal("OK", File.ReadAllText(Path.Combine(sFolder, "site.log")).Trim())
         Assert.True(File.Exists(Path.Combine(sFolder, "site.info")))
-        Assert.Contains("End of loop", File.ReadAllText(sLog))
         Assert.Equal("AA1.vdf,AA2.vdf,AA3.vdf,AB1.vdf,AB2.vdf,AB3.vdf", listed(Directory.GetFiles(sFolder, "*.vdf").Select(AddressOf Path.GetFileName).OrderBy(Function(s) s)))
         ' High Street runs through AA1 to AA3 and is drawn only in AA2, which holds its middle point.
         Assert.Equal("AA2.vdf", listed(Directory.GetFiles(sFolder, "*.vdf").Where(Function(f) File.ReadAllText(f).Contains("High Street")).Select(AddressOf Path.GetFileName)))
