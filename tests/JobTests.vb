@@ -20,6 +20,11 @@ Public Class JobTests
         Return String.Join(",", items.Cast(Of Object))
     End Function
 
+    ''' <summary>The names of the folder's files that match the pattern, in order.</summary>
+    Private Shared Function filesIn(ByVal sFolder As String, Optional ByVal sPattern As String = "*") As String
+        Return listed(Directory.GetFiles(sFolder, sPattern).Select(AddressOf Path.GetFileName).OrderBy(Function(s) s))
+    End Function
+
     <Fact>
     Public Sub EsriStartReloadsTheSavedLayers()
         Using frm As frmMain = startEsri()
@@ -125,7 +130,7 @@ Public Class JobTests
             frm.txtGridSize.Text = "100"
             Dim sTiles As String = newFolder()
             frm.splitEsri(sTiles)
-            Assert.Equal("AA1.vdf,AA2.vdf,AA3.vdf,AB1.vdf,AB2.vdf", listed(Directory.GetFiles(sTiles).Select(AddressOf Path.GetFileName).OrderBy(Function(s) s)))
+            Assert.Equal("AA1.vdf,AA2.vdf,AA3.vdf,AB1.vdf,AB2.vdf", filesIn(sTiles))
             Assert.Contains("High Street", File.ReadAllText(Path.Combine(sTiles, "AA1.vdf")))
             Assert.Equal("AB3.vdf", frm.txtStatus.Text)
         End Using
@@ -138,7 +143,7 @@ Public Class JobTests
             frm.txtGridSize.Text = "200"
             Dim sTiles As String = newFolder()
             frm.splitEsri(sTiles)
-            Assert.Equal("AA1.vdf,AB2.vdf", listed(Directory.GetFiles(sTiles).Select(AddressOf Path.GetFileName).OrderBy(Function(s) s)))
+            Assert.Equal("AA1.vdf,AB2.vdf", filesIn(sTiles))
             Assert.Contains("West", File.ReadAllText(Path.Combine(sTiles, "AA1.vdf")))
         End Using
     End Sub
@@ -152,7 +157,7 @@ Public Class JobTests
         Assert.True(run.WaitForExit(120000))
         Assert.Equal("OK", File.ReadAllText(Path.Combine(sFolder, "site.log")).Trim())
         Assert.True(File.Exists(Path.Combine(sFolder, "site.info")))
-        Assert.Equal("AA1.vdf,AA2.vdf,AA3.vdf,AB1.vdf,AB2.vdf,AB3.vdf", listed(Directory.GetFiles(sFolder, "*.vdf").Select(AddressOf Path.GetFileName).OrderBy(Function(s) s)))
+        Assert.Equal("AA1.vdf,AA2.vdf,AA3.vdf,AB1.vdf,AB2.vdf,AB3.vdf", filesIn(sFolder, "*.vdf"))
         ' High Street runs through AA1 to AA3 and is drawn only in AA2, which holds its middle point.
         Assert.Equal("AA2.vdf", listed(Directory.GetFiles(sFolder, "*.vdf").Where(Function(f) File.ReadAllText(f).Contains("High Street")).Select(AddressOf Path.GetFileName)))
     End Sub
