@@ -320,10 +320,10 @@ Public Class frmMain
 
             ' A MODE argument on the command line overrides MODE in the ini [MAPCONTROL] section.
             ' Only the exact values ESRI and CADCORP pick a map control.
-            Dim sCondition As String = cmd.Item("MODE")
-            If sCondition.Length = 0 Then
-                sCondition = ini.Item("MAPCONTROL", "MODE")
-                If sCondition.Length = 0 Then
+            Dim sGisMode As String = cmd.Item("MODE")
+            If sGisMode.Length = 0 Then
+                sGisMode = ini.Item("MAPCONTROL", "MODE")
+                If sGisMode.Length = 0 Then
                     MsgBox("GIS Mode not set" & vbCrLf & "Either pass a MODE parameter or set MODE= in the ini file [MAPCONTROL] section", MsgBoxStyle.Critical)
                     Me.Close()
                 End If
@@ -344,7 +344,7 @@ Public Class frmMain
 
             Trace.WriteLine("Command: " & Command())
 
-            If sCondition = "ESRI" Then
+            If sGisMode = "ESRI" Then
                 Trace.WriteLine("ESRI MODE")
                 Me.eGisMode = EnumGisMode.ESRI
 
@@ -352,7 +352,7 @@ Public Class frmMain
                 Dim esriMapControl As New Trimble.TPS.TpsGisMapControls.TpsEsriMapControl()
                 mapControl = esriMapControl
 
-            ElseIf sCondition = "CADCORP" Then
+            ElseIf sGisMode = "CADCORP" Then
                 Trace.WriteLine("CADCORP MODE")
                 Me.eGisMode = EnumGisMode.CadCorp
                 Dim ccMapControl As New Trimble.TPS.TpsGisMapControls.TpsCadcorpMapControl()
