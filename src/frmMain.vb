@@ -199,9 +199,8 @@ Public Class frmMain
             Dim dX, dY As Double
             Dim dStartX, dStartY As Double
             Dim dEndX, dEndY As Double
-            Dim iIndex2 As Integer
-            Dim iIndex1 As Integer
-            Dim sIndex1 As String
+            Dim iColumn As Integer
+            Dim sRowCode As String
 
             Try
                 ' If the grid size text is not a number or is not positive, nothing is exported.
@@ -235,18 +234,17 @@ Public Class frmMain
             dEndY = EsriRect.yMax
             ' Tile files are named by row code plus a 1-based column number: AA1.vdf, AA2.vdf,
             ' then AB1.vdf for the next row.
-            sIndex1 = "AA"
+            sRowCode = "AA"
             Dim bFailure As Boolean = False
             ' Rows and columns stop once a tile would start at or beyond the maximum, so the last
             ' tile may pass the extent. Example: snapped yMin 12000, yMax 14500, grid 1000 gives
             ' rows at 12000, 13000 and 14000.
             Do While dY < dEndY And Not bFailure
                 dX = dStartX
-                iIndex2 = 0
+                iColumn = 0
 
                 Do While dX < dEndX And Not bFailure
-                    iIndex1 = 0
-                    iIndex2 += 1
+                    iColumn += 1
                     EsriRect.xMin = dX
                     EsriRect.yMin = dY
                     EsriRect.xMax = dX + gridSize
@@ -257,9 +255,9 @@ Public Class frmMain
                     ' path without one is a folder, and tiles go inside it.
                     If IO.Path.GetExtension(sFolder).Length = 0 Then
 
-                        sFile = sFolder & "\" & sIndex1 & iIndex2.ToString & ".vdf"
+                        sFile = sFolder & "\" & sRowCode & iColumn.ToString & ".vdf"
                     Else
-                        sFile = IO.Path.GetDirectoryName(sFolder) & "\" & sIndex1 & iIndex2.ToString & ".vdf"
+                        sFile = IO.Path.GetDirectoryName(sFolder) & "\" & sRowCode & iColumn.ToString & ".vdf"
                     End If
                     makeVdf(bkg, EsriRect, sFile)
                     dX = dX + gridSize
@@ -267,10 +265,10 @@ Public Class frmMain
                 dY = dY + gridSize
                 ' The row code steps through the second letter; after AZ it moves the first letter
                 ' on, so AZ is followed by BA.
-                If sIndex1.EndsWith("Z") Then
-                    sIndex1 = Chr(Asc(sIndex1.Substring(0, 1)) + 1) & "A"
+                If sRowCode.EndsWith("Z") Then
+                    sRowCode = Chr(Asc(sRowCode.Substring(0, 1)) + 1) & "A"
                 Else
-                    sIndex1 = sIndex1.Substring(0, 1) & Chr(Asc(sIndex1.Substring(1, 1)) + 1)
+                    sRowCode = sRowCode.Substring(0, 1) & Chr(Asc(sRowCode.Substring(1, 1)) + 1)
                 End If
 
 
