@@ -289,8 +289,8 @@ Public Class frmMain
         Dim result As Integer = 20000
         Dim sTemp As String = cmd.Item("MAXENTITIES")
         If sTemp.Length > 0 Then
-            Dim y As Integer = Integer.Parse(sTemp)
-            If y > 0 Then result = y
+            Dim iValue As Integer = Integer.Parse(sTemp)
+            If iValue > 0 Then result = iValue
         End If
         Return result
     End Function
